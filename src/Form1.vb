@@ -32,6 +32,8 @@ Public Class Form1
             moRAPI = Nothing
         End If
         ProgressScreenMethods.ProgressClose()
+        ' Mono's NotifyIcon does not join the form's components, so the form's Dispose misses it.
+        NotifyIcon1.Dispose()
     End Sub
 
 
@@ -120,7 +122,11 @@ Public Class Form1
 
         ' The upload comes after the device's CSV files are copied and deleted. Sending it first
         ' would pull the fresh list straight back and delete it from the device.
-        UploadReplinishmentFile(moRAPI, sTerminalLoc)
+        ' A device gone during the pass makes the upload fail; the pass still ends.
+        Try
+            UploadReplinishmentFile(moRAPI, sTerminalLoc)
+        Catch ex As Exception
+        End Try
 
         moRAPI.Disconnect()
 
@@ -133,7 +139,8 @@ Public Class Form1
         mbIsCopyRunning = False
 
         NotifyIcon1.Icon = My.Resources.Disconnected
-        NotifyIcon1.ShowBalloonTip(5000, Me.Text, "Sync Complete", ToolTipIcon.Info)
+        ' Mono draws the balloon as a window of the calling thread, so the UI thread shows it.
+        Me.BeginInvoke(New MethodInvoker(Sub() NotifyIcon1.ShowBalloonTip(5000, Me.Text, "Sync Complete", ToolTipIcon.Info)))
 
     End Sub
 
