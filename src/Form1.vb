@@ -84,7 +84,8 @@ Public Class Form1
         ' passes in the same second still get different folders.
         sLocalPath = GetFolderWorking() & Now.ToString("yyyyMMddHHmmss") & "-" & Guid.NewGuid.ToString & "\"
 
-        NotifyIcon1.Icon = My.Resources.Connected
+        ' Mono's NotifyIcon draws through windows of the calling thread, so the UI thread updates it.
+        Me.BeginInvoke(New MethodInvoker(Sub() NotifyIcon1.Icon = My.Resources.Connected))
 
         Try
             moRAPI.Connect(False, 2)
@@ -138,9 +139,10 @@ Public Class Form1
 
         mbIsCopyRunning = False
 
-        NotifyIcon1.Icon = My.Resources.Disconnected
-        ' Mono draws the balloon as a window of the calling thread, so the UI thread shows it.
-        Me.BeginInvoke(New MethodInvoker(Sub() NotifyIcon1.ShowBalloonTip(5000, Me.Text, "Sync Complete", ToolTipIcon.Info)))
+        Me.BeginInvoke(New MethodInvoker(Sub()
+                                             NotifyIcon1.Icon = My.Resources.Disconnected
+                                             NotifyIcon1.ShowBalloonTip(5000, Me.Text, "Sync Complete", ToolTipIcon.Info)
+                                         End Sub))
 
     End Sub
 

@@ -22,10 +22,8 @@ Partial Class ProgressScreen
     'Do not modify it using the code editor.
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
-        Me.components = New System.ComponentModel.Container
         Me.lblText = New System.Windows.Forms.Label
         Me.ProgressBar1 = New System.Windows.Forms.ProgressBar
-        Me.Timer1 = New System.Windows.Forms.Timer(Me.components)
         Me.SuspendLayout()
         '
         'lblText
@@ -42,9 +40,6 @@ Partial Class ProgressScreen
         Me.ProgressBar1.Name = "ProgressBar1"
         Me.ProgressBar1.Size = New System.Drawing.Size(410, 23)
         Me.ProgressBar1.TabIndex = 1
-        '
-        'Timer1
-        '
         '
         'ProgressScreen
         '
@@ -66,6 +61,5 @@ Partial Class ProgressScreen
     End Sub
     Friend WithEvents lblText As System.Windows.Forms.Label
     Friend WithEvents ProgressBar1 As System.Windows.Forms.ProgressBar
-    Friend WithEvents Timer1 As System.Windows.Forms.Timer
 
 End Class

@@ -204,33 +204,58 @@ Public Class Form1Tests
 
         GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(moForm.Button1, {EventArgs.Empty})
 
-        Assert.True(WaitFor(Function() miSyncsComplete = 2), "count=" & miSyncsComplete & " stored=" & File.ReadAllText(Stored("ScannedSummary.csv")) & " terminal=" & String.Join(",", Directory.GetFiles(Path.Combine(msDevice, "My Documents"))) & " working=" & String.Join(",", Directory.GetFileSystemEntries(msWorking)))
+        Assert.True(WaitFor(Function() miSyncsComplete = 2))
         Assert.Equal("ScannedSummary.csv from terminal" & NL & "second scan" & NL, File.ReadAllText(Stored("ScannedSummary.csv")))
         Assert.False(File.Exists(Terminal("ScannedSummary.csv")))
+    End Sub
+
+    ''' <summary>
+    ''' Moves the terminal's folder, and waits for the next look of ActiveSync at it.
+    ''' </summary>
+    Private Shared Sub MoveAndWait(ByVal i_sFrom As String, ByVal i_sTo As String)
+        Directory.Move(i_sFrom, i_sTo)
+        Threading.Thread.Sleep(1500)
+    End Sub
+
+    ''' <summary>
+    ''' Opens the other end of a pipe on the terminal, so that the copy waiting on it goes on.
+    ''' </summary>
+    Private Shared Sub Release(ByVal i_sPipe As String)
+        Assert.True(Task.Run(Sub() File.Open(i_sPipe, FileMode.Open, FileAccess.Write, FileShare.ReadWrite).Close()).Wait(20000))
     End Sub
 
     <Fact>
     Public Sub UndockingStopsAfterTheCurrentFileAndLeavesTheRestForTheNextPass()
         Directory.CreateDirectory(msStorage)
         File.WriteAllText(Stored("InventoryItems.csv"), "list")
-        ' A.csv is a pipe: copying it waits until the test opens it, after the terminal has gone.
+        ' A.csv and B.csv are pipes: copying one waits until the test opens its other end.
         Dim sStaging As String = Path.Combine(msDevice & "-staging", "My Documents")
         Directory.CreateDirectory(sStaging)
-        Process.Start("mkfifo", """" & Path.Combine(sStaging, "A.csv") & """").WaitForExit()
-        Dock("B.csv", "C.csv")
+        For Each sPipe As String In {"A.csv", "B.csv"}
+            Process.Start("mkfifo", """" & Path.Combine(sStaging, sPipe) & """").WaitForExit()
+        Next
+        Dock("C.csv")
+        Dim sGone As String = Path.Combine(msRoot, "gone")
+
+        ' Undocked and docked again while A.csv is copied: the pass ends after A.csv.
         Assert.True(WaitFor(Function() Directory.GetDirectories(msWorking).Length = 1))
         Threading.Thread.Sleep(1000)
-
-        Dim sGone As String = Path.Combine(msRoot, "gone")
-        Directory.Move(msDevice, sGone)
-        Threading.Thread.Sleep(1500)
-        Assert.True(Task.Run(Sub() File.Open(Path.Combine(sGone, "My Documents", "A.csv"), FileMode.Open, FileAccess.Write).Close()).Wait(20000))
-
-        Assert.True(WaitFor(Function() miSyncsComplete = 1), "no Sync Complete")
+        MoveAndWait(msDevice, sGone)
+        Directory.Move(sGone, msDevice)
+        Release(Terminal("A.csv"))
+        Assert.True(WaitFor(Function() miSyncsComplete = 1), "the pass went on after A.csv")
         Assert.True(File.Exists(Stored("A.csv")))
-        Assert.False(File.Exists(Stored("B.csv")))
-        Assert.True(File.Exists(Path.Combine(sGone, "My Documents", "B.csv")))
+        Assert.True(File.Exists(Terminal("C.csv")))
+
+        ' The next pass takes B.csv; undocked for good while it does, it ends, and C.csv stays.
+        Assert.True(WaitFor(Function() Directory.GetDirectories(msWorking).Length = 1))
+        Threading.Thread.Sleep(1000)
+        MoveAndWait(msDevice, sGone)
+        Release(Path.Combine(sGone, "My Documents", "B.csv"))
+        Assert.True(WaitFor(Function() miSyncsComplete = 2), "no Sync Complete")
+        Assert.True(File.Exists(Stored("B.csv")))
         Assert.True(File.Exists(Path.Combine(sGone, "My Documents", "C.csv")))
+        Assert.False(File.Exists(Stored("C.csv")))
     End Sub
 
     <Fact>
@@ -239,15 +264,14 @@ Public Class Form1Tests
         ProgressUpdateMax(2)
         ProgressUpdateValue(3)
         ProgressUpdateText("Copying File A.csv")
-        Dim oScreen As ProgressScreen = Nothing
-        Assert.True(WaitFor(Function()
-                                oScreen = Application.OpenForms.OfType(Of ProgressScreen).FirstOrDefault
-                                Return oScreen IsNot Nothing AndAlso oScreen.lblText.Text = "Copying File A.csv" AndAlso oScreen.ProgressBar1.Value = 2
-                            End Function))
+        Dim oScreen As ProgressScreen = Application.OpenForms.OfType(Of ProgressScreen).Single
+        Assert.True(oScreen.Visible)
+        Assert.Equal("Copying File A.csv", oScreen.lblText.Text)
+        Assert.Equal(2, oScreen.ProgressBar1.Value)
 
         ProgressClose()
         ProgressClose()
-        Assert.True(WaitFor(Function() oScreen.IsDisposed))
+        Assert.True(oScreen.IsDisposed)
     End Sub
 
 End Class
