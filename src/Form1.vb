@@ -22,6 +22,10 @@ Public Class Form1
     Private WithEvents moRAPI As RAPI
 
     Private Sub Form1_FormClosing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+        ' A running pass ends before the connection it uses is let go.
+        If (moCopyFiles IsNot Nothing) Then
+            moCopyFiles.Join()
+        End If
         moActiveSync = Nothing
         If (moRAPI IsNot Nothing) Then
             Try
@@ -60,6 +64,7 @@ Public Class Form1
         End While
 
         mbIsConneced = True
+        mbIsCopyRunning = True
 
         moCopyFiles = New System.Threading.Thread(AddressOf CopyFilesFromTerminal)
         moCopyFiles.Start()
@@ -93,6 +98,7 @@ Public Class Form1
             ' The flag is cleared on a failed connect so the next Active event does not wait
             ' forever.
             mbIsCopyRunning = False
+            Me.BeginInvoke(New MethodInvoker(Sub() NotifyIcon1.Icon = My.Resources.Disconnected))
             Exit Sub
         End Try
 
@@ -129,11 +135,18 @@ Public Class Form1
         Catch ex As Exception
         End Try
 
-        moRAPI.Disconnect()
+        Try
+            moRAPI.Disconnect()
+        Catch ex As Exception
+        End Try
 
         ' Every working subfolder is processed, not only this pass's, so folders left by an
-        ' interrupted or failed pass are merged now.
-        ProcessTempDirs()
+        ' interrupted or failed pass are merged now. A failed merge leaves its files for a later
+        ' pass, and this pass still ends.
+        Try
+            ProcessTempDirs()
+        Catch ex As Exception
+        End Try
 
         ProgressClose()
 
@@ -286,9 +299,9 @@ Public Class Form1
             ' The other files are appended line by line. The source is deleted only after both
             ' streams are closed, and any error leaves it for a later pass.
             ProgressUpdateText("Merging file " & sName)
+            Dim liRead As TextReader = Nothing
+            Dim liReadWrite As StreamWriter = Nothing
             Try
-                Dim liRead As TextReader
-                Dim liReadWrite As StreamWriter
                 Dim line As String = ""
 
                 liRead = File.OpenText(i_sFile)
@@ -308,6 +321,8 @@ Public Class Form1
 
                 System.IO.File.Delete(i_sFile)
             Catch ex As Exception
+                If (liRead IsNot Nothing) Then liRead.Dispose()
+                If (liReadWrite IsNot Nothing) Then liReadWrite.Dispose()
             End Try
 
         End If
@@ -372,14 +387,17 @@ Public Class Form1
             sPath = sPath & "\"
         End If
 
-        ' If the storage folder can't be created, the application exits.
+        ' If the storage folder can't be created, the application exits. The copy thread calls
+        ' this too, so the window is closed on its own thread.
         If (Directory.Exists(sPath) = False) Then
             Try
                 Directory.CreateDirectory(sPath)
             Catch ex As Exception
                 MsgBox("Error creating folder " & sPath & " " & ex.Message)
-                Me.Close()
-                Application.Exit()
+                Me.BeginInvoke(New MethodInvoker(Sub()
+                                                     Me.Close()
+                                                     Application.Exit()
+                                                 End Sub))
                 Stop
             End Try
         End If

@@ -150,6 +150,22 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
+    Public Sub ExitDuringAPassLetsThePassEndFirst()
+        MakePipes("A.csv")
+        Dock()
+        Assert.True(WaitFor(Function() Directory.GetDirectories(msWorking).Length = 1))
+        ClickTrayIcon()
+        Task.Run(Sub()
+                     Threading.Thread.Sleep(1000)
+                     Release(Terminal("A.csv"))
+                 End Sub)
+        moForm.cmdExit.PerformClick()
+        Assert.True(moForm.IsDisposed)
+        Assert.True(File.Exists(Stored("A.csv")))
+        Assert.False(File.Exists(Terminal("A.csv")))
+    End Sub
+
+    <Fact>
     Public Sub DockingCopiesTheFilesAndSendsTheList()
         Directory.CreateDirectory(msStorage)
         File.WriteAllText(Stored("InventoryItems.csv"), "list")
@@ -169,6 +185,19 @@ Public Class Form1Tests
         DockAndSync()
         Assert.Empty(Directory.GetFiles(Path.Combine(msDevice, "My Documents")))
         Assert.Empty(Directory.GetDirectories(msWorking))
+    End Sub
+
+    <Fact>
+    Public Sub AMergeThatFailsStillEndsThePassAndTheNextDockSyncs()
+        ' The working folder is missing while no file was copied to create it.
+        moSettings("WorkingDirectory") = Path.Combine(msRoot, "missing")
+        DockAndSync()
+        Dim sGone As String = Path.Combine(msRoot, "gone")
+        MoveAndWait(msDevice, sGone)
+        File.WriteAllText(Path.Combine(sGone, "My Documents", "Scans.csv"), "scan")
+        Directory.Move(sGone, msDevice)
+        Assert.True(WaitFor(Function() miSyncsComplete = 2), "the next dock did not sync")
+        Assert.Equal("scan", File.ReadAllText(Stored("Scans.csv")))
     End Sub
 
     <Fact>
@@ -218,6 +247,17 @@ Public Class Form1Tests
     End Sub
 
     ''' <summary>
+    ''' Puts pipes on the terminal to be docked: copying one waits until the test opens its other end.
+    ''' </summary>
+    Private Sub MakePipes(ByVal ParamArray i_sPipes As String())
+        Dim sStaging As String = Path.Combine(msDevice & "-staging", "My Documents")
+        Directory.CreateDirectory(sStaging)
+        For Each sPipe As String In i_sPipes
+            Process.Start("mkfifo", """" & Path.Combine(sStaging, sPipe) & """").WaitForExit()
+        Next
+    End Sub
+
+    ''' <summary>
     ''' Opens the other end of a pipe on the terminal, so that the copy waiting on it goes on.
     ''' </summary>
     Private Shared Sub Release(ByVal i_sPipe As String)
@@ -228,12 +268,7 @@ Public Class Form1Tests
     Public Sub UndockingStopsAfterTheCurrentFileAndLeavesTheRestForTheNextPass()
         Directory.CreateDirectory(msStorage)
         File.WriteAllText(Stored("InventoryItems.csv"), "list")
-        ' A.csv and B.csv are pipes: copying one waits until the test opens its other end.
-        Dim sStaging As String = Path.Combine(msDevice & "-staging", "My Documents")
-        Directory.CreateDirectory(sStaging)
-        For Each sPipe As String In {"A.csv", "B.csv"}
-            Process.Start("mkfifo", """" & Path.Combine(sStaging, sPipe) & """").WaitForExit()
-        Next
+        MakePipes("A.csv", "B.csv")
         Dock("C.csv")
         Dim sGone As String = Path.Combine(msRoot, "gone")
 
