@@ -8,7 +8,7 @@ Public Class Form1
     ''' <summary>
     ''' These flags are shared between the ActiveSync event handlers and the copy thread.
     ''' </summary>
-    Dim mbIsConneced As Boolean = False
+    Dim mbIsConnected As Boolean = False
     Dim mbIsCopyRunning As Boolean = False
 
     Dim moCopyFiles As Threading.Thread = Nothing
@@ -63,7 +63,7 @@ Public Class Form1
             System.Threading.Thread.Sleep(250)
         End While
 
-        mbIsConneced = True
+        mbIsConnected = True
         mbIsCopyRunning = True
 
         moCopyFiles = New System.Threading.Thread(AddressOf CopyFilesFromTerminal)
@@ -72,7 +72,7 @@ Public Class Form1
     End Sub
 
     Private Sub moActiveSync_Listen() Handles moActiveSync.Listen
-        mbIsConneced = False
+        mbIsConnected = False
     End Sub
 #End Region
 
@@ -120,7 +120,7 @@ Public Class Form1
                 CopyFileToPC(sTerminalLoc, oFileList.Item(i), sLocalPath)
                 ' Copying stops once the Listen event reports the device gone. Files not yet
                 ' copied stay on the device for the next connection.
-                If (mbIsConneced = False) Then
+                If (mbIsConnected = False) Then
                     Exit For
                 End If
             Next
@@ -131,7 +131,7 @@ Public Class Form1
         ' would pull the fresh list straight back and delete it from the device.
         ' A device gone during the pass makes the upload fail; the pass still ends.
         Try
-            UploadReplinishmentFile(moRAPI, sTerminalLoc)
+            UploadReplenishmentFile(moRAPI, sTerminalLoc)
         Catch ex As Exception
         End Try
 
@@ -192,7 +192,7 @@ Public Class Form1
 
     End Sub
 
-    Private Sub UploadReplinishmentFile(ByVal i_oRAPI As RAPI, ByVal i_sTerminalDir As String)
+    Private Sub UploadReplenishmentFile(ByVal i_oRAPI As RAPI, ByVal i_sTerminalDir As String)
 
         Dim orig As String = GetFolderStorage()
 
