@@ -194,14 +194,14 @@ Public Class Form1
 
     Private Sub UploadReplenishmentFile(ByVal i_oRAPI As RAPI, ByVal i_sTerminalDir As String)
 
-        Dim orig As String = GetFolderStorage()
+        Dim sStorage As String = GetFolderStorage()
 
-        If (System.IO.File.Exists(orig & "InventoryItems.csv") = False) Then
+        If (System.IO.File.Exists(sStorage & "InventoryItems.csv") = False) Then
             Exit Sub
         End If
 
         ' True overwrites the list already on the device.
-        i_oRAPI.CopyFileToDevice(orig & "InventoryItems.csv", i_sTerminalDir & "InventoryItems.csv", True)
+        i_oRAPI.CopyFileToDevice(sStorage & "InventoryItems.csv", i_sTerminalDir & "InventoryItems.csv", True)
 
 
     End Sub
@@ -264,31 +264,31 @@ Public Class Form1
             Exit Sub
         End If
 
-        Dim sName2 As String
-        sName2 = Path.GetFileNameWithoutExtension(i_sFile).ToLower
+        Dim sBaseName As String
+        sBaseName = Path.GetFileNameWithoutExtension(i_sFile).ToLower
 
         ' Names are compared lowercased and without extension, so "ScannedSummary.csv" gives
         ' "scannedsummary". If the overwrite setting is off, summary and products files fall
         ' through to the merge branch below and are appended.
-        If (sName2 = "scannedsummary") And My.Settings.OverwriteSummary = True Then
+        If (sBaseName = "scannedsummary") And My.Settings.OverwriteSummary = True Then
             Try
                 System.IO.File.Delete(sTarget)
                 System.IO.File.Move(i_sFile, sTarget)
             Catch ex As Exception
             End Try
-        ElseIf (sName2 = "scannedproducts") And My.Settings.OverwriteScannedProducts = True Then
+        ElseIf (sBaseName = "scannedproducts") And My.Settings.OverwriteScannedProducts = True Then
             Try
                 System.IO.File.Delete(sTarget)
                 System.IO.File.Move(i_sFile, sTarget)
             Catch ex As Exception
             End Try
-        ElseIf (sName2 = "inventoryitems") Then
+        ElseIf (sBaseName = "inventoryitems") Then
             ' An InventoryItems.csv that already exists in storage is left in the working folder,
             ' which keeps that folder from being deleted.
             Try
             Catch ex As Exception
             End Try
-        ElseIf (sName2 = "inventoryitemsupdate") Then
+        ElseIf (sBaseName = "inventoryitemsupdate") Then
             Try
                 System.IO.File.Delete(sTarget)
                 System.IO.File.Move(i_sFile, sTarget)
@@ -299,30 +299,30 @@ Public Class Form1
             ' The other files are appended line by line. The source is deleted only after both
             ' streams are closed, and any error leaves it for a later pass.
             ProgressUpdateText("Merging file " & sName)
-            Dim liRead As TextReader = Nothing
-            Dim liReadWrite As StreamWriter = Nothing
+            Dim oReader As TextReader = Nothing
+            Dim oWriter As StreamWriter = Nothing
             Try
                 Dim line As String = ""
 
-                liRead = File.OpenText(i_sFile)
-                liReadWrite = File.AppendText(sTarget)
+                oReader = File.OpenText(i_sFile)
+                oWriter = File.AppendText(sTarget)
 
-                line = liRead.ReadLine
+                line = oReader.ReadLine
 
                 While Not (line Is Nothing)
-                    liReadWrite.WriteLine(line)
-                    line = liRead.ReadLine
+                    oWriter.WriteLine(line)
+                    line = oReader.ReadLine
                 End While
 
-                liRead.Close()
-                liRead.Dispose()
-                liReadWrite.Close()
-                liReadWrite.Dispose()
+                oReader.Close()
+                oReader.Dispose()
+                oWriter.Close()
+                oWriter.Dispose()
 
                 System.IO.File.Delete(i_sFile)
             Catch ex As Exception
-                If (liRead IsNot Nothing) Then liRead.Dispose()
-                If (liReadWrite IsNot Nothing) Then liReadWrite.Dispose()
+                If (oReader IsNot Nothing) Then oReader.Dispose()
+                If (oWriter IsNot Nothing) Then oWriter.Dispose()
             End Try
 
         End If
