@@ -81,7 +81,6 @@ Public Class Form1
         mbIsCopyRunning = True
 
         Dim oFileList As FileList
-        Dim oFile As FileInformation
         Dim i As Integer
 
         Dim sLocalPath As String
